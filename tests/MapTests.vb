@@ -76,8 +76,8 @@ Public Class MapTests
 
     <Fact>
     Public Sub SnapshotSavesTheView320By320()
-        Dim snapshot As String = Path.Combine(Path.GetTempPath(), "GDIPlusSnapshot.bmp")
-        File.Delete(snapshot)
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "GDIPlusTests")).FullName
+        Dim snapshot As String = Path.Combine(folder, "snapshot.bmp")
         Using map As New GDIPlus.Form1()
             map.Show()
             ChooseFile(snapshot)
@@ -87,7 +87,7 @@ Public Class MapTests
             Assert.Equal(New Size(320, 320), saved.Size)
             AssertMapAndFrame(saved)
         End Using
-        File.Delete(snapshot)
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>

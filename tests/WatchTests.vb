@@ -6,7 +6,9 @@ Public Class WatchTests
     Implements IDisposable
 
     Private ReadOnly m_before As Dictionary(Of String, Object)
-    Private ReadOnly m_picture As String = Path.Combine(Path.GetTempPath(), "GDIWatchTests.bmp")
+    ''' <summary>A folder of the tests' own, deleted after each test.</summary>
+    Private ReadOnly m_folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "GDIWatchTests")).FullName
+    Private ReadOnly m_picture As String = Path.Combine(m_folder, "lime.bmp")
 
     Public Sub New()
         Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("GDIWatch")
@@ -30,7 +32,7 @@ Public Class WatchTests
             Next
             key.Close()
         End If
-        File.Delete(m_picture)
+        Directory.Delete(m_folder, True)
     End Sub
 
     ''' <summary>Stores state as SaveStateInfo writes it, with the hands at their defaults.</summary>
@@ -119,7 +121,7 @@ Public Class WatchTests
 
     <Fact>
     Public Sub StoredPictureThatFailsToLoadKeepsWhatWasReadBeforeIt()
-        Store(Color.Blue, Path.Combine(Path.GetTempPath(), "missing.bmp"))
+        Store(Color.Blue, Path.Combine(m_folder, "missing.bmp"))
         Using clock As New GDIWatch.Form1()
             clock.Show()
             Dim face As Bitmap = Painted(clock, 160)
