@@ -23,8 +23,13 @@ Friend Module Ui
         wait.Start()
     End Sub
 
-    ''' <summary>Types file into the next file dialog's name box and presses Open or Save.</summary>
+    ''' <summary>
+    ''' Types file into the next file dialog's name box and presses Open or Save. Mono's file
+    ''' dialog opens in the folder it showed last; where that is gone, it falls back to the
+    ''' desktop folder, and stops on a message box where that is missing too.
+    ''' </summary>
     Sub ChooseFile(ByVal file As String)
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Answer(Sub(dialog)
                    dialog.Controls.OfType(Of ComboBox)().First(Function(box) box.Focused).Text = file
                    dialog.AcceptButton.PerformClick()
