@@ -13,7 +13,7 @@ Public Class MapTests
     End Sub
 
     Private Shared Function View(ByVal map As GDIPlus.Form1, ByVal field As String) As Single
-        Return CSng(GetType(GDIPlus.Form1).GetField(field, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(map))
+        Return CSng(Ui.Field(map, field))
     End Function
 
     Private Shared Sub AssertMapAndFrame(ByVal view As Bitmap)

@@ -36,6 +36,11 @@ Friend Module Ui
                End Sub)
     End Sub
 
+    ''' <summary>A private field of a program's form, such as the state that a job sets.</summary>
+    Function Field(ByVal form As Form, ByVal name As String) As Object
+        Return form.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+    End Function
+
     Function Painted(ByVal form As Form, ByVal size As Integer) As Bitmap
         Dim picture As New Bitmap(size, size)
         form.DrawToBitmap(picture, New Rectangle(0, 0, size, size))

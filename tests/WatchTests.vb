@@ -49,7 +49,7 @@ Public Class WatchTests
     End Sub
 
     Private Shared Function PenColour(ByVal clock As GDIWatch.Form1, ByVal pen As String) As Integer
-        Return CType(GetType(GDIWatch.Form1).GetField(pen, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(clock), Pen).Color.ToArgb()
+        Return CType(Field(clock, pen), Pen).Color.ToArgb()
     End Function
 
     <Fact>
