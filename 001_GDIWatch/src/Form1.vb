@@ -178,9 +178,15 @@ Public Class Form1
         cD.FilterIndex = 2
         cD.RestoreDirectory = True
 
+        ' A file that is no picture leaves the face and its stored file as they were.
         If cD.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            m_imageFile = cD.FileName()
-            m_image = New Bitmap(m_imageFile)
+            Try
+                Dim image As New Bitmap(cD.FileName())
+                m_image.Dispose()
+                m_image = image
+                m_imageFile = cD.FileName()
+            Catch
+            End Try
         End If
 
     End Sub
@@ -195,6 +201,7 @@ Public Class Form1
         key.SetValue("imageFile", m_imageFile)
         key.SetValue("posX", m_posX)
         key.SetValue("posY", m_posY)
+        key.Close()
     End Sub
 
     ''' <summary>
