@@ -163,7 +163,9 @@ Public Class Form1
         g.ResetTransform()
         ' The frame is drawn untransformed so it stays fixed while the map moves. The clip still
         ' applies, so only the inner half of the 3-pixel pen shows.
-        g.DrawPath(New Pen(Color.Red, 3.0F), m_path)
+        Using framePen As New Pen(Color.Red, 3.0F)
+            g.DrawPath(framePen, m_path)
+        End Using
     End Sub
 
     Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
@@ -222,10 +224,10 @@ Public Class Form1
         If sfd.ShowDialog() = DialogResult.OK Then
             ' 320 by 320 holds the whole circle. DoDrawing applies no pending key flags, so this
             ' saves the last painted view.
-            Dim bmp As Bitmap = New Bitmap(320, 320)
-            Dim g As Graphics = Graphics.FromImage(bmp)
-            DoDrawing(g)
-            bmp.Save(sfd.FileName)
+            Using bmp As Bitmap = New Bitmap(320, 320), g As Graphics = Graphics.FromImage(bmp)
+                DoDrawing(g)
+                bmp.Save(sfd.FileName)
+            End Using
         End If
     End Sub
 
@@ -234,7 +236,6 @@ Public Class Form1
     End Sub
 
     Private Sub MenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
-        AddHandler PrintDocument1.PrintPage, AddressOf PrintDocument1_PrintPage
         PrintDocument1.Print()
     End Sub
 #End Region
