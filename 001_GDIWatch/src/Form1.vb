@@ -15,12 +15,12 @@ Public Class Form1
     Private m_secondPen As New Pen(Color.Red, 2)
     Private m_ringPen As New Pen(Color.Yellow, 6)
     Private m_image As New Bitmap("default.bmp")
-    Private m_imageFile As New String("none")
+    Private m_imageFile As String = "none"
 
     Private m_fontFamily As New FontFamily("Impact")
     Private m_font As New Font(m_fontFamily, 24, FontStyle.Bold, GraphicsUnit.Pixel)
     Private m_brush As New SolidBrush(Color.Red)
-    Private m_str As New String("none")
+    Private m_str As String = "none"
     Private m_format As New StringFormat
 
     Private m_flagFrame As Boolean
@@ -84,10 +84,10 @@ Public Class Form1
         G.DrawEllipse(m_ringPen, 0, 0, 160, 160)
 
         Dim min, hour As Single
-        Dim x, y As Single
-        Dim dX, dY As Single
-        Dim mhx, mhy As Single
-        Dim ms As Single
+        Dim minX, minY As Single
+        Dim hourX, hourY As Single
+        Dim secX, secY As Single
+        Dim sec As Single
 
         Dim time As DateTime = Now
         Dim month As Int32 = time.Month
@@ -95,26 +95,26 @@ Public Class Form1
         m_str = month & "." & day
         G.DrawString(m_str, m_font, m_brush, 80, 110, m_format)
 
-        ms = time.Second
+        sec = time.Second
         min = time.Minute
         hour = time.Hour
 
         ' Angles run clockwise from twelve as 90 - minutes * 6 degrees, turned into radians
         ' with 3.14. At 15 minutes the angle is 0, so the 75-pixel hand ends at (155, 80) and
         ' points to three. y is negated because screen y grows downward.
-        x = System.Math.Cos((90 - min * 6) / 180 * 3.14) * 75
-        y = System.Math.Sin((90 - min * 6) / 180 * 3.14) * 75
-        G.DrawLine(m_minutePen, 80, 80, x + 80, -y + 80)
+        minX = System.Math.Cos((90 - min * 6) / 180 * 3.14) * 75
+        minY = System.Math.Sin((90 - min * 6) / 180 * 3.14) * 75
+        G.DrawLine(m_minutePen, 80, 80, minX + 80, -minY + 80)
 
         ' The hour hand moves 30 degrees per hour plus half a degree per minute, so at 3:30 it
         ' is at 105 degrees.
-        dX = System.Math.Cos((90 - (hour * 30 + min * 30 / 60)) / 180 * 3.14) * 60
-        dY = System.Math.Sin((90 - (hour * 30 + min * 30 / 60)) / 180 * 3.14) * 60
-        G.DrawLine(m_hourPen, 80, 80, dX + 80, -dY + 80)
+        hourX = System.Math.Cos((90 - (hour * 30 + min * 30 / 60)) / 180 * 3.14) * 60
+        hourY = System.Math.Sin((90 - (hour * 30 + min * 30 / 60)) / 180 * 3.14) * 60
+        G.DrawLine(m_hourPen, 80, 80, hourX + 80, -hourY + 80)
 
-        mhx = System.Math.Cos((90 - ms * 6) / 180 * 3.14) * 75
-        mhy = System.Math.Sin((90 - ms * 6) / 180 * 3.14) * 75
-        G.DrawLine(m_secondPen, 80, 80, mhx + 80, -mhy + 80)
+        secX = System.Math.Cos((90 - sec * 6) / 180 * 3.14) * 75
+        secY = System.Math.Sin((90 - sec * 6) / 180 * 3.14) * 75
+        G.DrawLine(m_secondPen, 80, 80, secX + 80, -secY + 80)
 
         ' SaveStateInfo writes these values, so the saved position is where the form was at
         ' its last paint.
@@ -171,20 +171,20 @@ Public Class Form1
     End Sub
 
     Private Sub MenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem1.Click
-        Dim cD As New OpenFileDialog
+        Dim ofd As New OpenFileDialog
 
-        cD.InitialDirectory = "c:\"
-        cD.Filter = "bmp files (*.bmp)|*.bmp|All files (*.*)|*.*"
-        cD.FilterIndex = 2
-        cD.RestoreDirectory = True
+        ofd.InitialDirectory = "c:\"
+        ofd.Filter = "bmp files (*.bmp)|*.bmp|All files (*.*)|*.*"
+        ofd.FilterIndex = 2
+        ofd.RestoreDirectory = True
 
         ' A file that is no picture leaves the face and its stored file as they were.
-        If cD.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+        If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             Try
-                Dim image As New Bitmap(cD.FileName())
+                Dim image As New Bitmap(ofd.FileName())
                 m_image.Dispose()
                 m_image = image
-                m_imageFile = cD.FileName()
+                m_imageFile = ofd.FileName()
             Catch
             End Try
         End If
