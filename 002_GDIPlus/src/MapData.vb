@@ -96,21 +96,21 @@ Public Class MapData
         ' This table and m_text each hold six entries, the same number as the final X,Y pairs in
         ' m_data.
         m_image = New String() { _
-            New String("se.bmp"), _
-            New String("akebono.bmp"), _
-            New String("yotuya3.bmp"), _
-            New String("chuo.bmp"), _
-            New String("4syou.bmp"), _
-            New String("rekishi.bmp") _
+            "se.bmp", _
+            "akebono.bmp", _
+            "yotuya3.bmp", _
+            "chuo.bmp", _
+            "4syou.bmp", _
+            "rekishi.bmp" _
         }
 
         m_text = New String() { _
-            New String("青葉出版"), _
-            New String("曙橋"), _
-            New String("四谷三丁目"), _
-            New String("中央大学"), _
-            New String("四谷第四小"), _
-            New String("歴史博物館") _
+            "青葉出版", _
+            "曙橋", _
+            "四谷三丁目", _
+            "中央大学", _
+            "四谷第四小", _
+            "歴史博物館" _
         }
 
         ' Callers must read in exactly the layout order. If one count disagrees with the entries
@@ -121,19 +121,19 @@ Public Class MapData
     End Sub
 
     Public Function GetData() As Integer
-        Dim id As Integer = m_data(m_idxData)
+        Dim value As Integer = m_data(m_idxData)
         m_idxData = m_idxData + 1
-        Return id
+        Return value
     End Function
     Public Function GetImage() As String
-        Dim id As String = m_image(m_idxImage)
+        Dim value As String = m_image(m_idxImage)
         m_idxImage = m_idxImage + 1
-        Return id
+        Return value
     End Function
     Public Function GetText() As String
-        Dim id As String = m_text(m_idxText)
+        Dim value As String = m_text(m_idxText)
         m_idxText = m_idxText + 1
-        Return id
+        Return value
     End Function
 #End Region
 
