@@ -11,7 +11,7 @@ Public Class MapManager
     ''' POIs, each section prefixed by its own count.
     ''' </summary>
     Public Sub LoadMap()
-        Dim tmp, i, k As Int32
+        Dim count, i, k As Int32
         Dim offset As Int32 = 0
 
         ' DrawMap draws only the first m_num entries, so the three section counts should add
@@ -20,8 +20,8 @@ Public Class MapManager
         ReDim m_objects(m_num)
 
         'load roads
-        tmp = m_db.GetData
-        For i = 0 To tmp - 1
+        count = m_db.GetData
+        For i = 0 To count - 1
             Dim road As New MapRoad
             ' Arguments are evaluated left to right, so the values are read as red, green,
             ' blue. Each must be 0-255.
@@ -33,13 +33,13 @@ Public Class MapManager
                 ' Reads x before y for each point.
                 road.AddPoint(j, m_db.GetData, m_db.GetData)
             Next
-            m_objects(i) = CType(road, MapObject)
+            m_objects(i) = road
         Next
-        offset += tmp
+        offset += count
 
         'load buildings
-        tmp = m_db.GetData
-        For i = 0 To tmp - 1
+        count = m_db.GetData
+        For i = 0 To count - 1
             Dim building As New MapBuilding
             building.SetColor(Color.FromArgb(m_db.GetData, m_db.GetData, m_db.GetData))
             k = m_db.GetData
@@ -48,18 +48,18 @@ Public Class MapManager
                 building.AddPoint(j, m_db.GetData, m_db.GetData)
             Next
             ' Offset places buildings after the roads, and POIs after both.
-            m_objects(offset + i) = CType(building, MapObject)
+            m_objects(offset + i) = building
         Next
-        offset += tmp
+        offset += count
 
         'load pois
-        tmp = m_db.GetData
-        For i = 0 To tmp - 1
+        count = m_db.GetData
+        For i = 0 To count - 1
             Dim poi As New MapPoi
             poi.SetLocation(m_db.GetData, m_db.GetData)
             poi.SetString(m_db.GetText)
             poi.LoadImage(m_db.GetImage)
-            m_objects(offset + i) = CType(poi, MapObject)
+            m_objects(offset + i) = poi
         Next
     End Sub
 
@@ -131,8 +131,8 @@ Public Class MapPoi
     Private m_str As String = "none"
     Private m_location As New PointF
     Private m_brush As New SolidBrush(Color.Black)
-    Private fontFamily As New FontFamily("ＭＳ ゴシック")
-    Private m_font As New Font(fontFamily, 16, FontStyle.Bold, GraphicsUnit.Pixel)
+    Private m_fontFamily As New FontFamily("ＭＳ ゴシック")
+    Private m_font As New Font(m_fontFamily, 16, FontStyle.Bold, GraphicsUnit.Pixel)
     Private container As GraphicsContainer
 End Class
 
