@@ -46,7 +46,7 @@ Public Class MapTests
             Press(map, Keys.Z)
             Assert.Equal(0.0F, View(map, "m_rot"))
             Press(map, Keys.Q, Keys.Q, Keys.A)
-            Assert.Equal(1.1F, View(map, "m_bias"), 5)
+            Assert.Equal(1.1F, View(map, "m_zoom"), 5)
         End Using
     End Sub
 
@@ -55,9 +55,9 @@ Public Class MapTests
         Using map As New GDIPlus.Form1()
             map.Show()
             Press(map, Enumerable.Repeat(Keys.Q, 12).ToArray())
-            Assert.Equal(2.0F, View(map, "m_bias"))
+            Assert.Equal(2.0F, View(map, "m_zoom"))
             Press(map, Enumerable.Repeat(Keys.A, 16).ToArray())
-            Assert.Equal(0.5F, View(map, "m_bias"))
+            Assert.Equal(0.5F, View(map, "m_zoom"))
         End Using
     End Sub
 

@@ -36,7 +36,7 @@ Public Class Form1
     ''' <summary>
     ''' Zoom factor, which OnPaint keeps between 0.5 and 2.0.
     ''' </summary>
-    Private m_bias As Single
+    Private m_zoom As Single
 
     Private m_mtx As Drawing2D.Matrix = New Drawing2D.Matrix()
     Private m_path As Drawing2D.GraphicsPath = New Drawing2D.GraphicsPath()
@@ -49,19 +49,12 @@ Public Class Form1
         m_posX = 320
         m_posY = 320
         m_rot = 0
-        m_bias = 1.0F
+        m_zoom = 1.0F
 
         ' マップの読み込み
         m_map.LoadMap()
 
         ' クリッピングリージョンを作成
-        Dim pts As Point() = { _
-            New Point(20, 30), _
-            New Point(100, 50), _
-            New Point(180, 30), _
-            New Point(180, 100), _
-            New Point(100, 80), _
-            New Point(20, 100)}
         m_path.StartFigure()
         m_path.AddEllipse(0, 0, 320, 320)
         m_path.CloseFigure()
@@ -119,16 +112,16 @@ Public Class Form1
             m_x = False
         End If
         If m_q Then
-            m_bias = CType(m_bias + 0.1, Single)
-            If m_bias > 2.0 Then
-                m_bias = 2.0F
+            m_zoom = CType(m_zoom + 0.1, Single)
+            If m_zoom > 2.0 Then
+                m_zoom = 2.0F
             End If
             m_q = False
         End If
         If m_a Then
-            m_bias = CType(m_bias - 0.1, Single)
-            If m_bias < 0.5 Then
-                m_bias = 0.5F
+            m_zoom = CType(m_zoom - 0.1, Single)
+            If m_zoom < 0.5 Then
+                m_zoom = 0.5F
             End If
             m_a = False
         End If
@@ -147,7 +140,7 @@ Public Class Form1
         ' there, then goes to the circle centre 160,160. At zoom 2 with no rotation, map point
         ' (m_posX + 10, m_posY) lands at 180,160.
         m_mtx.Translate(-m_posX, -m_posY, Drawing2D.MatrixOrder.Append)
-        m_mtx.Scale(m_bias, m_bias, Drawing2D.MatrixOrder.Append)
+        m_mtx.Scale(m_zoom, m_zoom, Drawing2D.MatrixOrder.Append)
         m_mtx.Rotate(m_rot, Drawing2D.MatrixOrder.Append)
         m_mtx.Translate(160.0F, 160.0F, Drawing2D.MatrixOrder.Append)
         g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
